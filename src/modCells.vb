@@ -1,0 +1,28 @@
+Module modCells
+    Dim cellRects(8, 8) As Rectangle
+    Dim crInit As Boolean = False
+
+    Public Function getCellRect(ByVal x As Integer, ByVal y As Integer, _
+                                brd As MSSBoard) As Rectangle
+        If Not crInit Then initCellRect(brd)
+        Return cellRects(x, y)
+    End Function
+
+    Public Function getAllCells(brd As MSSBoard) As Rectangle(,)
+        If Not crInit Then initCellRect(brd)
+        ' Returns the shared array itself, so a caller's changes affect every later lookup.
+        Return cellRects
+    End Function
+
+    Public Sub mouseClick(ByVal x As Integer, ByVal y As Integer, _
+                          ByVal delay As Integer)
+
+        SetCursorPos(x, y)
+        System.Threading.Thread.Sleep(25)
+        'left button down and up
+        mouse_event(6, x, y, 0, 0)
+        System.Threading.Thread.Sleep(delay)
+
+    End Sub
+
+End Module
