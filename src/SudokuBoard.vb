@@ -311,8 +311,8 @@ Public MustInherit Class SudokuBoard
         End If
         Dim res2 As String = mySolver.ToString
         ' The solver text must give nine lines, each splitting on "|" into at least nine values.
-        ' The line index is y and the field index is x.
-        Dim lines() As String = res2.Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        ' The line index is y and the field index is x. Lines end in vbCrLf or, under Mono, vbLf.
+        Dim lines() As String = res2.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
         Dim row(8) As String
         For y = 0 To 8
             row = lines(y).Split(New String() {"|"}, StringSplitOptions.RemoveEmptyEntries)
@@ -329,6 +329,25 @@ Public MustInherit Class SudokuBoard
         Else
             verified = True
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Clicks each answered cell that is not a given into the game window at offset: the cell,
+    ''' then its number on the game's number pad.
+    ''' </summary>
+    Public Overridable Sub fill(offset As Point)
+        For y = 0 To 8
+            For x = 0 To 8
+                If Not cells(x, y).fixed AndAlso cells(x, y).value > 0 Then enterCell(x, y, offset)
+            Next
+        Next
+    End Sub
+
+    Protected Sub enterCell(x As Integer, y As Integer, offset As Point)
+        Dim rect As Rectangle = cellRects(x, y)
+        mouseClick(offset.X + rect.X + rect.Width \ 2, offset.Y + rect.Y + rect.Height \ 2, parameters.speed)
+        Dim pad As Point = parameters.numberPad(cells(x, y).value - 1)
+        mouseClick(offset.X + pad.X, offset.Y + pad.Y, parameters.speed)
     End Sub
 
     Public Overrides Function ToString() As String
@@ -537,6 +556,7 @@ Public Class IcebreakerBoard10
                 End If
                 ' The second "=" is a comparison, so isIce receives its Boolean result.
                 cells(x, y).isIce = symbols(x, y) = 10
+                ice(x, y) = cells(x, y).isIce
             Next
         Next
     End Sub
@@ -566,6 +586,21 @@ Public Class IcebreakerBoard10
             b.Dispose()
         End If
         MyBase.renderCell(cell, rect, g)
+    End Sub
+
+    ''' <summary>
+    ''' Enters the move getBestMove picks, then rescans the ice, until the game shows its end or
+    ''' no move is left. An entered cell is marked fixed, so it is not picked again.
+    ''' </summary>
+    Public Overrides Sub fill(offset As Point)
+        Do
+            Dim move As Point = getBestMove()
+            ' getBestMove gives Point(0, 0) when nothing is left to pick.
+            Dim cell As sudokuCell = cells(move.X, move.Y)
+            If cell.value = 0 OrElse cell.isIce OrElse cell.fixed Then Exit Do
+            enterCell(move.X, move.Y, offset)
+            cell.fixed = True
+        Loop While rescanIce()
     End Sub
 
     Private Function getBestMove() As Point

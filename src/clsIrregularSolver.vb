@@ -29,7 +29,8 @@ Public Class clsIrregularSolver
         Return True
     End Function
     Public Sub New(silent As Boolean, inputString As String)
-        Dim allLines() As String = inputString.Split(vbCr)
+        ' Lines end in vbCrLf or, under Mono, vbLf; a trailing vbCr converts like a space.
+        Dim allLines() As String = inputString.Split(vbLf)
         n = allLines(0)
         boardByRegion = New List(Of List(Of Integer))
         For i As Integer = 0 To n - 1

@@ -1,3 +1,9 @@
+Public Enum MSSBoard
+    brd10Standard
+    brd10Irregular
+    brd10Icebreaker
+End Enum
+
 Module modCells
     Dim cellRects(8, 8) As Rectangle
     Dim crInit As Boolean = False
@@ -13,6 +19,17 @@ Module modCells
         ' Returns the shared array itself, so a caller's changes affect every later lookup.
         Return cellRects
     End Function
+
+    Private Sub initCellRect(brd As MSSBoard)
+        ' The three boards share one layout: 44-pixel cells 4 pixels apart, under the header band.
+        ' cellRects(column, row) is in the coordinates of the window capture.
+        For x = 0 To 8
+            For y = 0 To 8
+                cellRects(x, y) = New Rectangle(20 + x * 48, 190 + y * 48, 44, 44)
+            Next
+        Next
+        crInit = True
+    End Sub
 
     Public Sub mouseClick(ByVal x As Integer, ByVal y As Integer, _
                           ByVal delay As Integer)
