@@ -51,66 +51,55 @@ Public Class FormTests
              End Sub)
     End Sub
 
-    <Fact>
-    Public Sub Fill_ClicksTheAnswerIntoTheGame_OnTheChosenGamesPad()
-        Dim game As Process = StartGame("standard.txt", "# Puzzle")
+    ''' <summary>
+    ''' Runs test on frmSudoku beside the stand-in showing puzzle, with game chosen at the least wait.
+    ''' </summary>
+    Private Shared Sub WithGame(puzzle As String, game As String, test As Action(Of frmSudoku))
+        Dim standIn As Process = StartGame(puzzle, game)
         Try
             OnUi(Sub()
                      Using form = ShowForm()
-                         form.cmbGame.SelectedItem = "# Puzzle"
+                         form.cmbGame.SelectedItem = game
                          form.nudSpeed.Value = 50
-                         form.btnRead.PerformClick()
-                         form.btnSolve.PerformClick()
-                         form.btnFill.PerformClick()
-                         Assert.Equal(Answer("standard.txt"), Grid(ReadGame(), "value"))
+                         test(form)
                      End Using
                  End Sub)
         Finally
-            game.Kill()
-            game.WaitForExit()
+            standIn.Kill()
+            standIn.WaitForExit()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub Fill_ClicksTheAnswerIntoTheGame_OnTheChosenGamesPad()
+        WithGame("standard.txt", "# Puzzle", Sub(form)
+                                                 form.btnRead.PerformClick()
+                                                 form.btnSolve.PerformClick()
+                                                 form.btnFill.PerformClick()
+                                                 Assert.Equal(Answer("standard.txt"), Grid(ReadGame(), "value"))
+                                             End Sub)
     End Sub
 
     <Fact>
     Public Sub Fill_IceBreaker_BreaksAllIceInItsOwnOrder_UntilTheGameEnds()
-        Dim game As Process = StartGame("icebreaker.txt")
-        Try
-            OnUi(Sub()
-                     Using form = ShowForm()
-                         form.cmbGame.SelectedItem = "Sudoku"
-                         form.nudSpeed.Value = 50
-                         form.btnRead.PerformClick()
-                         form.btnSolve.PerformClick()
-                         form.btnFill.PerformClick()
-                         Dim window As Bitmap = snapWindow(False)
-                         Assert.Equal(&HFFF15A24, window.GetPixel(373, 162).ToArgb)
-                         Dim board = SudokuBoard.ReadBoard(window)
-                         Assert.IsType(Of StandardBoard10)(board)
-                         ' Filling stops at the end: some cells are left empty.
-                         Assert.Contains("0", Grid(board, "value"))
-                     End Using
-                 End Sub)
-        Finally
-            game.Kill()
-            game.WaitForExit()
-        End Try
+        WithGame("icebreaker.txt", "Sudoku", Sub(form)
+                                                 form.btnRead.PerformClick()
+                                                 form.btnSolve.PerformClick()
+                                                 form.btnFill.PerformClick()
+                                                 Dim window As Bitmap = snapWindow(False)
+                                                 Assert.Equal(&HFFF15A24, window.GetPixel(373, 162).ToArgb)
+                                                 Dim board = SudokuBoard.ReadBoard(window)
+                                                 Assert.IsType(Of StandardBoard10)(board)
+                                                 ' Filling stops at the end: some cells are left empty.
+                                                 Assert.Contains("0", Grid(board, "value"))
+                                             End Sub)
     End Sub
 
     <Fact>
     Public Sub Auto_ReadsSolvesAndFillsInOneClick()
-        Dim game As Process = StartGame("irregular.txt")
-        Try
-            OnUi(Sub()
-                     Using form = ShowForm()
-                         form.cmbGame.SelectedItem = "Sudoku"
-                         form.nudSpeed.Value = 50
-                         form.btnAuto.PerformClick()
-                         Assert.Equal(Answer("irregular.txt"), Grid(ReadGame(), "value"))
-                     End Using
-                 End Sub)
-        Finally
-            game.Kill()
-            game.WaitForExit()
-        End Try
+        WithGame("irregular.txt", "Sudoku", Sub(form)
+                                                form.btnAuto.PerformClick()
+                                                Assert.Equal(Answer("irregular.txt"), Grid(ReadGame(), "value"))
+                                            End Sub)
     End Sub
 End Class
