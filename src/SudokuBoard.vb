@@ -121,11 +121,11 @@ Public MustInherit Class SudokuBoard
                 Dim r As Rectangle = brdCells(y, x)
                 Dim p As Color = bmp.GetPixel(r.X + 16, r.Y + 30)
                 ' ToArgb of opaque white is -1, so a white sample pixel means an empty cell. Any
-                ' other colour is mapped by hue: -1 stops in the debugger and 10 is counted as
-                ' ice.
+                ' other colour is mapped by hue: -1 stops in the debugger and is read as an empty
+                ' cell, and 10 is counted as ice.
                 If p.ToArgb() <> (-1) Then
                     Dim hue As Integer = scanResult.getSymbol(p.GetHue())
-                    If hue = -1 Then Debugger.Break()
+                    If hue = -1 Then Debugger.Break() : hue = 0
                     If hue = 10 Then icePixels += 1
                     symbols(y, x) = hue
                 Else
@@ -211,9 +211,9 @@ Public MustInherit Class SudokuBoard
 
         If cells(0, 0) Is Nothing Then Return
 
-        ' "/" divides as Double and the result is rounded on assignment. One pixel is held back so
-        ' the closing line at cs*9 stays inside the image; a 451-pixel square gives cs = 50.
-        Dim cs As Integer = Math.Min((img.Width - 1) / 9, (img.Height - 1) / 9)
+        ' "\" divides as Integer and drops the rest. One pixel is held back so the closing line at
+        ' cs*9 stays inside the image; a 451-pixel square gives cs = 50.
+        Dim cs As Integer = Math.Min((img.Width - 1) \ 9, (img.Height - 1) \ 9)
         Dim g As Graphics = Graphics.FromImage(img)
         g.FillRectangle(Brushes.White, 0, 0, img.Width, img.Height)
 
@@ -271,6 +271,7 @@ Public MustInherit Class SudokuBoard
         p.StandardInput.Write(board10)
         p.WaitForExit()
         Dim res As String = p.StandardOutput.ReadToEnd
+        p.Dispose()
 
         ' The in-process solver is only a cross-check that breaks into the debugger on a mismatch.
         ' The external program's output is what fills the cells.
@@ -509,7 +510,7 @@ Public Class IrregularBoard10
         Dim g As Graphics = Graphics.FromImage(img)
         Dim gridPen As New Pen(Color.Black, 3)
         ' This is the same formula as the base render, so the house borders line up with its grid.
-        Dim cs As Integer = Math.Min((img.Width - 1) / 9, (img.Height - 1) / 9)
+        Dim cs As Integer = Math.Min((img.Width - 1) \ 9, (img.Height - 1) \ 9)
         For x = 0 To 8
             For y = 0 To 8
                 Dim rect As New Rectangle(cs * x, cs * y, cs, cs)
@@ -604,8 +605,8 @@ Public Class IcebreakerBoard10
     End Sub
 
     Private Function getBestMove() As Point
-        Dim movelist(9) As List(Of Point)
-        For i = 0 To 9
+        Dim movelist(16) As List(Of Point)
+        For i = 0 To 16
             movelist(i) = New List(Of Point)
         Next
 
@@ -613,7 +614,7 @@ Public Class IcebreakerBoard10
             For y = 0 To 8
                 Dim cell As sudokuCell = cells(x, y)
                 ' Candidates are filled cells that are neither fixed nor ice. They are bucketed by
-                ' the ice count along their row and column.
+                ' the ice count along their row and column, which is 16 at most.
                 If cell.value > 0 And (Not cell.isIce) And (Not cell.fixed) Then
                     Dim matches As Integer = 0
                     For i = 0 To 8
@@ -629,7 +630,7 @@ Public Class IcebreakerBoard10
         ' The highest count wins; within a bucket the first added wins, which is the lowest x,
         ' then the lowest y. Cells with no ice nearby are never picked. With no candidate the
         ' function ends without Return and yields Point(0,0).
-        For i = 9 To 1 Step -1
+        For i = 16 To 1 Step -1
             If movelist(i).Count > 0 Then
                 Return movelist(i)(0)
             End If
@@ -647,6 +648,7 @@ Public Class IcebreakerBoard10
         Dim headerColor As Integer = hdr.ToArgb
         If headerColor = &HFFF15A24 Then
             ' This indicates end of game.
+            snapshot.Dispose()
             Return False
         End If
 
@@ -664,6 +666,7 @@ Public Class IcebreakerBoard10
         Next
 
 
+        snapshot.Dispose()
         Return True
     End Function
 

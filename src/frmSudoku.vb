@@ -11,6 +11,7 @@ Public Class frmSudoku
         If window Is Nothing Then Exit Sub
 
         curBoard = SudokuBoard.ReadBoard(window)
+        window.Dispose()
         If curBoard Is Nothing Then Exit Sub
         Dim board As New Bitmap(451, 451)
         curBoard.render(board)
@@ -48,6 +49,7 @@ Public Class frmSudoku
         ' Filling goes ahead only if the game window can be captured.
         Dim window As Bitmap = snapWindow(False)
         If window Is Nothing Then Exit Sub
+        window.Dispose()
         curBoard.fill(parameters.windowOffset)
     End Sub
 

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Reads one cell: the symbol from ink hue, and the gap between each edge of rect and the first ink
-''' found.
+''' found, the whole width or height where none is.
 ''' </summary>
 Public Class scanResult
     Public symbol As Integer
@@ -27,13 +27,14 @@ Public Class scanResult
     Public Sub New(bmp As Bitmap, rect As Rectangle)
         symbol = -1
         Dim l, r, t, b As Integer
-        l = 0 : r = 0 : t = 0 : b = 0
+        ' Each starts one step past its scan, which means no ink found.
+        l = rect.Right : r = rect.Left - 1 : t = rect.Bottom : b = rect.Top - 1
 
         Dim i, j As Integer
         ' Scans columns from the left edge to the middle. A pixel counts as ink when it is not
         ' opaque white (ToArgb -1) and its brightness is under 0.85.
         For i = rect.Left To CInt((rect.Right + rect.Left) / 2)
-            For j = rect.Top To rect.Bottom
+            For j = rect.Top To rect.Bottom - 1
                 Dim col = bmp.GetPixel(i, j)
                 If col.ToArgb <> -1 AndAlso col.GetBrightness < 0.85 Then
                     l = i
@@ -46,11 +47,11 @@ Public Class scanResult
                     Exit For
                 End If
             Next
-            If l > 0 Then Exit For
+            If l < rect.Right Then Exit For
         Next
 
-        For i = rect.Right To CInt((rect.Right + rect.Left) / 2) Step -1
-            For j = rect.Top To rect.Bottom
+        For i = rect.Right - 1 To CInt((rect.Right + rect.Left) / 2) Step -1
+            For j = rect.Top To rect.Bottom - 1
                 Dim col = bmp.GetPixel(i, j)
                 If col.ToArgb <> -1 AndAlso col.GetBrightness < 0.85 Then
                     r = i
@@ -61,11 +62,11 @@ Public Class scanResult
                     Exit For
                 End If
             Next
-            If r > 0 Then Exit For
+            If r >= rect.Left Then Exit For
         Next
 
         For j = rect.Top To CInt((rect.Top + rect.Bottom) / 2)
-            For i = rect.Left To rect.Right
+            For i = rect.Left To rect.Right - 1
                 Dim col = bmp.GetPixel(i, j)
                 If col.ToArgb <> -1 AndAlso col.GetBrightness < 0.85 Then
                     t = j
@@ -76,11 +77,11 @@ Public Class scanResult
                     Exit For
                 End If
             Next
-            If t > 0 Then Exit For
+            If t < rect.Bottom Then Exit For
         Next
 
-        For j = rect.Bottom To CInt((rect.Top + rect.Bottom) / 2) Step -1
-            For i = rect.Left To rect.Right
+        For j = rect.Bottom - 1 To CInt((rect.Top + rect.Bottom) / 2) Step -1
+            For i = rect.Left To rect.Right - 1
                 Dim col = bmp.GetPixel(i, j)
                 If col.ToArgb <> -1 AndAlso col.GetBrightness < 0.85 Then
                     b = j
@@ -91,11 +92,12 @@ Public Class scanResult
                     Exit For
                 End If
             Next
-            If b > 0 Then Exit For
+            If b >= rect.Top Then Exit For
         Next
 
         ' Margins are distances, not coordinates. With rect.Left 100 and ink first at column 112,
-        ' the left margin is 12.
-        margins = Rectangle.FromLTRB(l - rect.Left, t - rect.Top, rect.Right - r, rect.Bottom - b)
+        ' the left margin is 12. Right and Bottom are exclusive, so the last pixels inside are one
+        ' less.
+        margins = Rectangle.FromLTRB(l - rect.Left, t - rect.Top, rect.Right - 1 - r, rect.Bottom - 1 - b)
     End Sub
 End Class

@@ -62,6 +62,29 @@ Public Class BoardTests
     End Sub
 
     <Fact>
+    Public Sub Read_TakesAColourOfNoDigitAsEmpty_AndScansACellAtTheImageEdge()
+        ' Cell (2, 0) shows pale yellow, hue 60, at the pixel Read samples.
+        Dim window As New Bitmap(540, 700)
+        Using g As Graphics = Graphics.FromImage(window)
+            g.Clear(Color.White)
+        End Using
+        window.SetPixel(20 + 2 * 48 + 16, 190 + 30, Color.FromArgb(255, 255, 180))
+        Dim board = SudokuBoard.ReadBoard(window)
+        Assert.IsType(Of StandardBoard10)(board)
+        Assert.Equal(String.Concat(Enumerable.Repeat("000000000" & vbLf, 9)), Grid(board, "value"))
+
+        ' Red ink, digit 7, at (5, 5) of a cell as large as its image.
+        Dim cell As New Bitmap(10, 10)
+        Using g As Graphics = Graphics.FromImage(cell)
+            g.Clear(Color.White)
+        End Using
+        cell.SetPixel(5, 5, Color.Red)
+        Dim scan As New scanResult(cell, New Rectangle(0, 0, 10, 10))
+        Assert.Equal(7, scan.symbol)
+        Assert.Equal(Rectangle.FromLTRB(5, 5, 4, 4), scan.margins)
+    End Sub
+
+    <Fact>
     Public Sub Solve_FillsTheAnswer_AndVerifiesIt()
         OnUi(Sub()
                  parameters = New clsParameters(MSSGame.gameSudoku)
