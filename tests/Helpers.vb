@@ -41,16 +41,28 @@ Module Helpers
     End Sub
 
     ''' <summary>
-    ''' Starts the game stand-in showing a puzzle of stubs/puzzles, and waits for its window.
+    ''' Starts the game stand-in showing a puzzle of stubs/puzzles, and waits for its window. A
+    ''' stand-in that ends before its window is up, as one did once on a CI machine, is started once
+    ''' more; a second end fails with what it printed.
     ''' </summary>
     Public Function StartGame(puzzle As String, Optional game As String = "Sudoku") As Process
         Dim info As New ProcessStartInfo("mono", $"""{IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SudokuGame.exe")}"" ""{Root}/stubs/puzzles/{puzzle}"" ""{game}""")
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
-        Dim p As Process = Process.Start(info)
-        Assert.Equal("ready", p.StandardOutput.ReadLine())
-        Thread.Sleep(300)
-        Return p
+        info.RedirectStandardError = True
+        Dim errors As New Text.StringBuilder
+        For attempt = 1 To 2
+            Dim p As Process = Process.Start(info)
+            AddHandler p.ErrorDataReceived, Sub(sender, e) errors.AppendLine(e.Data)
+            p.BeginErrorReadLine()
+            If p.StandardOutput.ReadLine() = "ready" Then
+                Thread.Sleep(300)
+                Return p
+            End If
+            p.WaitForExit()
+            Thread.Sleep(1000)
+        Next
+        Throw New Exception("The game stand-in ended before its window was up:" & vbLf & errors.ToString)
     End Function
 
     ''' <summary>
