@@ -106,62 +106,62 @@ Public MustInherit Class SudokuBoard
     Shared Function ReadBoard(bmp As Bitmap) As SudokuBoard
         Dim mode As SudokuMode = SudokuMode.smUnknown
         Dim brdCells As Rectangle(,) = getAllCells(MSSBoard.brd10Standard)
-        Dim icePixels, borderPixels, y As Integer
+        Dim icePixels, borderPixels, x As Integer
         Dim symbols(8, 8) As Integer
         Dim borders(8, 8) As Integer
-        For y = 0 To 8
-            For x = 0 To 8
-                borders(y, x) = 0
-                symbols(y, x) = 0
+        For x = 0 To 8
+            For y = 0 To 8
+                borders(x, y) = 0
+                symbols(x, y) = 0
             Next
         Next
-        For y = 0 To 8
-            For x = 0 To 8
+        For x = 0 To 8
+            For y = 0 To 8
                 ' Dette er det første indrykkede bogstavs plads der sammenligner
-                Dim r As Rectangle = brdCells(y, x)
+                Dim r As Rectangle = brdCells(x, y)
                 Dim p As Color = bmp.GetPixel(r.X + 16, r.Y + 30)
                 ' ToArgb of opaque white is -1, so a white sample pixel means an empty cell. Any
                 ' other colour is mapped by hue: -1 stops in the debugger and is read as an empty
                 ' cell, and 10 is counted as ice.
-                If p.ToArgb() <> (-1) Then
-                    Dim hue As Integer = scanResult.getSymbol(p.GetHue())
-                    If hue = -1 Then Debugger.Break() : hue = 0
-                    If hue = 10 Then icePixels += 1
-                    symbols(y, x) = hue
+                If p.ToArgb() <> -1 Then
+                    Dim symbol As Integer = scanResult.getSymbol(p.GetHue())
+                    If symbol = -1 Then Debugger.Break() : symbol = 0
+                    If symbol = 10 Then icePixels += 1
+                    symbols(x, y) = symbol
                 Else
-                    symbols(y, x) = 0
+                    symbols(x, y) = 0
                 End If
             Next
         Next
 
-        For y = 0 To 8
-            For x = 0 To 8
-                If y < 8 Then
-                    Dim drawY As Integer = CInt((brdCells(y, x).Top + brdCells(y, x).Bottom) / 2)
-                    Dim drawX1 As Integer = brdCells(y, x).Right
-                    Dim drawX2 As Integer = brdCells(y + 1, x).Left
-                    For dx As Integer = drawX1 To drawX2
-                        Dim p As Color = bmp.GetPixel(dx, drawY)
+        For x = 0 To 8
+            For y = 0 To 8
+                If x < 8 Then
+                    Dim scanY As Integer = CInt((brdCells(x, y).Top + brdCells(x, y).Bottom) / 2)
+                    Dim scanX1 As Integer = brdCells(x, y).Right
+                    Dim scanX2 As Integer = brdCells(x + 1, y).Left
+                    For dx As Integer = scanX1 To scanX2
+                        Dim p As Color = bmp.GetPixel(dx, scanY)
                         ' Opaque black is &HFF000000. Exit For stops at the first dark pixel, so
                         ' each gap between two neighbouring cells adds at most one to borderPixels
                         ' (144 at most over the grid) and flags both cells.
                         If p.ToArgb = &HFF000000 Then
-                            borders(y, x) = borders(y, x) Or borderSides.brdRight
-                            borders(y + 1, x) = borders(y + 1, x) Or borderSides.brdLeft
+                            borders(x, y) = borders(x, y) Or borderSides.brdRight
+                            borders(x + 1, y) = borders(x + 1, y) Or borderSides.brdLeft
                             borderPixels += 1
                             Exit For
                         End If
                     Next
                 End If
-                If x < 8 Then
-                    Dim drawX As Integer = CInt((brdCells(y, x).Left + brdCells(y, x).Right) / 2)
-                    Dim drawY1 As Integer = brdCells(y, x).Bottom
-                    Dim drawY2 As Integer = brdCells(y, x + 1).Top
-                    For dy As Integer = drawY1 To drawY2
-                        Dim p As Color = bmp.GetPixel(drawX, dy)
+                If y < 8 Then
+                    Dim scanX As Integer = CInt((brdCells(x, y).Left + brdCells(x, y).Right) / 2)
+                    Dim scanY1 As Integer = brdCells(x, y).Bottom
+                    Dim scanY2 As Integer = brdCells(x, y + 1).Top
+                    For dy As Integer = scanY1 To scanY2
+                        Dim p As Color = bmp.GetPixel(scanX, dy)
                         If p.ToArgb = &HFF000000 Then
-                            borders(y, x) = borders(y, x) Or borderSides.brdBottom
-                            borders(y, x + 1) = borders(y, x + 1) Or borderSides.brdTop
+                            borders(x, y) = borders(x, y) Or borderSides.brdBottom
+                            borders(x, y + 1) = borders(x, y + 1) Or borderSides.brdTop
                             borderPixels += 1
                             Exit For
                         End If
