@@ -67,10 +67,10 @@ Public Class clsIrregularSolver
             ' Each given line is "region slot value". A region of -1 ends the list.
             Dim region As Integer = temp(0)
             If region <> -1 Then
-                Dim row As Integer = temp(1)
-                Dim col As Integer = temp(2)
-                boardByRegion(region)(row) = col
-                filled(region)(row) = True
+                Dim slot As Integer = temp(1)
+                Dim value As Integer = temp(2)
+                boardByRegion(region)(slot) = value
+                filled(region)(slot) = True
             Else
                 Exit While
             End If
@@ -83,9 +83,9 @@ Public Class clsIrregularSolver
             For j As Integer = 0 To n - 1
                 ' Each layout line holds n pairs of region and slot, so 2n tokens.
                 Dim region As Integer = temp(j * 2)
-                Dim row As Integer = temp(j * 2 + 1)
-                boardByRow(i)(j) = New Point(region, row)
-                regionToRowCol(region)(row) = New Point(i, j)
+                Dim slot As Integer = temp(j * 2 + 1)
+                boardByRow(i)(j) = New Point(region, slot)
+                regionToRowCol(region)(slot) = New Point(i, j)
             Next
         Next
 
