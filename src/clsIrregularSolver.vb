@@ -126,7 +126,7 @@ Public Class clsIrregularSolver
 
         Return -1
     End Function
-    Public Function ToString() As String
+    Public Overrides Function ToString() As String
         Dim t As New StringBuilder()
         For i As Integer = 0 To n - 1
             For j As Integer = 0 To n - 1
