@@ -310,10 +310,10 @@ Public MustInherit Class SudokuBoard
             MsgBox("Couldn't solve.")
             Exit Sub
         End If
-        Dim res2 As String = mySolver.ToString
+        Dim res As String = mySolver.ToString
         ' The solver text must give nine lines, each splitting on "|" into at least nine values.
         ' The line index is y and the field index is x. Lines end in vbCrLf or, under Mono, vbLf.
-        Dim lines() As String = res2.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim lines() As String = res.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
         Dim row(8) As String
         For y = 0 To 8
             row = lines(y).Split(New String() {"|"}, StringSplitOptions.RemoveEmptyEntries)
@@ -467,15 +467,15 @@ Public Class IrregularBoard10
     End Sub
 
     Public Sub identifyHouses(borders As Integer(,))
-        ' This local hides the lastHouse field, which stays -1. Houses are numbered in the
-        ' column-major order of their first cell. More than nine enclosed areas give numbers above
-        ' 8, which overrun the nine-entry lists in verify and ToString.
-        Dim lastHouse As Integer = 0
+        ' Houses are numbered in the column-major order of their first cell. More than nine
+        ' enclosed areas give numbers above 8, which overrun the nine-entry lists in verify and
+        ' ToString.
+        Dim nextHouse As Integer = 0
         For x = 0 To 8
             For y = 0 To 8
                 If cells(x, y).houseNumber = 9 Then
-                    housefill(x, y, borders, lastHouse)
-                    lastHouse += 1
+                    housefill(x, y, borders, nextHouse)
+                    nextHouse += 1
                 End If
             Next
         Next
@@ -626,7 +626,6 @@ Public Class IcebreakerBoard10
             Next
         Next
 
-        Dim bestMove As New Point
         ' The highest count wins; within a bucket the first added wins, which is the lowest x,
         ' then the lowest y. Cells with no ice nearby are never picked. With no candidate the
         ' function ends without Return and yields Point(0,0).
