@@ -64,7 +64,7 @@ Public Class frmSudoku
         btnFill_Click(sender, e)
     End Sub
 
-    Private Sub fmrSudoku_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSudoku_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' Handle -1 is HWND_TOPMOST, so the form stays above the game window while it is clicked.
         Call SetWindowPos(Me.Handle, New IntPtr(-1), Me.Left, Me.Top, Me.Width, Me.Height, 0)
 
